@@ -5,7 +5,6 @@
 Module Example
     Sub Main()
         Dim form As New Form With {.Text = "WaitDialog example", .ClientSize = New Size(742, 481)}
-        form.Controls.Add(New Label With {.Text = "The work is done.", .AutoSize = True, .Location = New Point(20, 20)})
         Dim dialog As New WaitDialog(form)
         AddHandler form.Shown, Sub()
                                    dialog.Activate()
