@@ -13,17 +13,18 @@ Namespace MRG.Controls.UI
 
         Private WithEvents m_Timer As New Timer With {.Interval = 100}
         Private m_Color As Color = Color.DarkGray
-        Private m_NumberSpoke As Integer = 12
-        Private m_SpokeThickness As Integer = 8
-        Private m_InnerCircleRadius As Integer = 17
-        Private m_OuterCircleRadius As Integer = 35
-        Private m_StylePreset As StylePresets = StylePresets.MacOSX
+        Private m_NumberSpoke As Integer
+        Private m_SpokeThickness As Integer
+        Private m_InnerCircleRadius As Integer
+        Private m_OuterCircleRadius As Integer
+        Private m_StylePreset As StylePresets
         ' Index of the leading spoke, counted clockwise from the top.
         Private m_Progress As Integer
 
         Sub New()
             Me.DoubleBuffered = True
             Me.ResizeRedraw = True
+            Me.StylePreset = StylePresets.MacOSX
         End Sub
 
         Public Property Active As Boolean
