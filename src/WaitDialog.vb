@@ -54,6 +54,7 @@ Public Class WaitDialog
             End With
             ' TimeOut is in milliseconds. Zero or less means the overlay never closes by itself.
             If TimeOut > 0 Then
+                If m_Timer IsNot Nothing Then m_Timer.Dispose()
                 m_Timer = New Timer
                 m_Timer.Interval = TimeOut
                 m_Timer.Start()
@@ -86,6 +87,7 @@ Public Class WaitDialog
                 .Location = New Point(CInt(Me.Width / 2 - Me.Loading.Width / 2), CInt(Me.Height / 2 - Me.Loading.Height / 2))
             End With
             If TimeOut > 0 Then
+                If m_Timer IsNot Nothing Then m_Timer.Dispose()
                 m_Timer = New Timer
                 m_Timer.Interval = TimeOut
                 m_Timer.Start()
@@ -116,6 +118,7 @@ Public Class WaitDialog
                 .Location = New Point(CInt(Me.Width / 2 - Me.Loading.Width / 2), CInt(Me.Height / 2 - Me.Loading.Height / 2))
             End With
             If TimeOut > 0 Then
+                If m_Timer IsNot Nothing Then m_Timer.Dispose()
                 m_Timer = New Timer
                 m_Timer.Interval = TimeOut
                 m_Timer.Start()
@@ -128,9 +131,7 @@ Public Class WaitDialog
     Public Sub Deactivate()
         Try
             If m_Timer IsNot Nothing Then
-                If m_Timer.Enabled Then
-                    m_Timer.Dispose()
-                End If
+                m_Timer.Dispose()
             End If
             ' Hide and Dispose must run on the UI thread. Invoke blocks the caller until they
             ' finish.
