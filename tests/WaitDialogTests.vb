@@ -1,7 +1,7 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
-''' One test a job, through WaitDialog on a real form as a caller uses it.
+''' Each test covers one of WaitDialog's jobs, on a real form as a caller uses it.
 ''' </summary>
 Public Class WaitDialogTests
     Private Shared Function NewForm() As Form
